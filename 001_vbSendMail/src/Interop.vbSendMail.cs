@@ -355,6 +355,10 @@ namespace vbSendMail
 				Monitor.Exit(this);
 			}
 		}
+		event __clsSendMail_SendSuccesfulEventHandler __clsSendMail_Event.SendSuccesful { add { add_SendSuccesful(value); } remove { remove_SendSuccesful(value); } }
+		event __clsSendMail_SendFailedEventHandler __clsSendMail_Event.SendFailed { add { add_SendFailed(value); } remove { remove_SendFailed(value); } }
+		event __clsSendMail_StatusEventHandler __clsSendMail_Event.Status { add { add_Status(value); } remove { remove_Status(value); } }
+		event __clsSendMail_ProgressEventHandler __clsSendMail_Event.Progress { add { add_Progress(value); } remove { remove_Progress(value); } }
 		/// <summary>
 		/// The argument must implement IConnectionPointContainer, or the cast throws
 		/// InvalidCastException.
@@ -428,6 +432,15 @@ namespace vbSendMail
 		void Progress([In][Out] ref int PercentComplete);
 	}
 
+	[ComEventInterface(typeof(__clsSendMail), typeof(__clsSendMail_EventProvider)), ComVisible(false), TypeLibType(TypeLibTypeFlags.FHidden)]
+	public interface __clsSendMail_Event
+	{
+		event __clsSendMail_SendSuccesfulEventHandler SendSuccesful;
+		event __clsSendMail_SendFailedEventHandler SendFailed;
+		event __clsSendMail_StatusEventHandler Status;
+		event __clsSendMail_ProgressEventHandler Progress;
+	}
+
 	[ComVisible(false)]
 	public delegate void __clsSendMail_ProgressEventHandler([In][Out] ref int PercentComplete);
 
@@ -496,6 +509,11 @@ namespace vbSendMail
 		string DecodeBase64String([MarshalAs(UnmanagedType.BStr), In] string str2Decode);
 	}
 
+	[ComImport, Guid("909E85D1-A062-4952-9FC0-B84367BB3F74"), CoClass(typeof(clsSendMailClass))]
+	public interface clsSendMail : _clsSendMail, __clsSendMail_Event
+	{
+	}
+
 	/// <summary>
 	/// In the ComSourceInterfaces string, names are separated by a null character and the list ends
 	/// with a double null. The listed name must match the event interface above.
@@ -545,5 +563,9 @@ namespace vbSendMail
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030055)]
 		[return: MarshalAs(UnmanagedType.BStr)]
 		public virtual extern string DecodeBase64String([In, MarshalAs(UnmanagedType.BStr)] string str2Decode);
+		public virtual extern event __clsSendMail_SendSuccesfulEventHandler SendSuccesful;
+		public virtual extern event __clsSendMail_SendFailedEventHandler SendFailed;
+		public virtual extern event __clsSendMail_StatusEventHandler Status;
+		public virtual extern event __clsSendMail_ProgressEventHandler Progress;
 	}
 }

@@ -85,8 +85,8 @@ Public Class hallclass
         Return sdt
     End Function
     ''' <summary>
-    ''' Renders a Code 128 barcode with checksum through System.Drawing, saves it as GIF bytes and
-    ''' wraps those bytes as an iTextSharp image.
+    ''' Renders a Code 128 barcode with checksum as a SkiaSharp bitmap and wraps it, PNG-encoded, as
+    ''' an iTextSharp image.
     ''' </summary>
     Private Shared Function CreateBarcodeImage(ByVal barcodeText As String) As Image
 
@@ -99,12 +99,10 @@ Public Class hallclass
         bc.AltText = barcodeText
         bc.GenerateChecksum = True
         bc.BarHeight = 20 'Adjust this value as needed
-        Dim bm = New System.Drawing.Bitmap(bc.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.White))
+        Dim bm = bc.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.White)
 
 
-        Dim stream As MemoryStream = New MemoryStream()
-        bm.Save(stream, System.Drawing.Imaging.ImageFormat.Gif)
-        Return Image.GetInstance(stream.ToArray())
+        Return Image.GetInstance(bm, SkiaSharp.SKEncodedImageFormat.Png, 100)
     End Function
     ''' <summary>
     ''' Adds one cell spanning colspan columns, with a fixed height of 30 points. Left padding of 95

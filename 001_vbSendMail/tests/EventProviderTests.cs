@@ -1,0 +1,81 @@
+using System.Collections.Generic;
+using vbSendMail;
+using vbSendMail.StandIn;
+using Xunit;
+
+// Subscriptions go through __clsSendMail_Event, which reaches the interop's event provider and sink
+// helpers over the stand-in component's connection point. A Send with no SMTP host raises
+// Progress(0) and then SendFailed, with no network involved.
+public class EventProviderTests
+{
+	private readonly clsSendMailStandIn component = new clsSendMailStandIn();
+	private readonly List<string> calls = new List<string>();
+
+	private __clsSendMail_Event Events
+	{
+		get { return component; }
+	}
+
+	[Fact]
+	public void HandlerAddedIsCalledWhenTheComponentRaisesTheEvent()
+	{
+		Events.SendFailed += (ref string explanation) => calls.Add(explanation);
+
+		component.Send();
+
+		Assert.Equal(new[] { "No SMTP host is set." }, calls);
+	}
+
+	[Fact]
+	public void TwoHandlersAreBothCalledAndRemovingOneLeavesTheOther()
+	{
+		__clsSendMail_ProgressEventHandler first = (ref int percent) => calls.Add("first " + percent);
+		__clsSendMail_ProgressEventHandler second = (ref int percent) => calls.Add("second " + percent);
+		Events.Progress += first;
+		Events.Progress += second;
+
+		component.Send();
+		Events.Progress -= first;
+		component.Send();
+
+		Assert.Equal(new[] { "first 0", "second 0", "second 0" }, calls);
+	}
+
+	[Fact]
+	public void RemovingTheLastHandlerReleasesTheConnectionPointAndALaterAddAdvisesAgain()
+	{
+		__clsSendMail_SendFailedEventHandler handler = (ref string explanation) => calls.Add("failed");
+		Events.SendFailed += handler;
+		Events.SendFailed -= handler;
+
+		component.Send();
+		Assert.Empty(calls);
+
+		Events.SendFailed += handler;
+		component.Send();
+		Assert.Equal(new[] { "failed" }, calls);
+	}
+
+	[Fact]
+	public void RemovingAHandlerNeverAddedDoesNothing()
+	{
+		Events.Status -= (ref string status) => calls.Add("never added");
+		Events.SendFailed += (ref string explanation) => calls.Add("added");
+		Events.SendFailed -= (ref string explanation) => calls.Add("never added");
+
+		component.Send();
+
+		Assert.Equal(new[] { "added" }, calls);
+	}
+
+	[Fact]
+	public void ASendFailedHandlerThatReassignsExplanationChangesWhatTheComponentPassesOn()
+	{
+		Events.SendFailed += (ref string explanation) => explanation = "rewritten by the first handler";
+		Events.SendFailed += (ref string explanation) => calls.Add(explanation);
+
+		component.Send();
+
+		Assert.Equal(new[] { "rewritten by the first handler" }, calls);
+	}
+}
