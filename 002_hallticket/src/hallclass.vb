@@ -16,9 +16,10 @@ Public Class hallclass
     ''' <summary>
     ''' Used by every query here. printhalleo and printhalle also search it for the server address
     ''' to pick the output folder and decide whether to open the viewer, so changing the host
-    ''' changes that too.
+    ''' changes that too. It is read from the host program's appSettings key CNS, falling back to
+    ''' this literal.
     ''' </summary>
-    Dim CNS As String = "Server=203.0.113.10,21443;Database=Agent;User ID=<db-user>;Password=<db-password>;"
+    Dim CNS As String = If(ConfigurationManager.AppSettings("CNS"), "Server=203.0.113.10,21443;Database=Agent;User ID=<db-user>;Password=<db-password>;")
     ''' <summary>
     ''' Returns a new connection that is open only if Open succeeded. A failure is swallowed, so the
     ''' caller receives a closed connection and sees the error at first use. The caller owns the
@@ -591,7 +592,7 @@ Public Class hallclass
         ' address tested here, the file is written next to the assembly and is not opened. With
         ' it, the file goes to the temp folder and is opened after Close.
         If InStr(CNS, "203.0.113.10") = 0 Then
-            strpath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
+            strpath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
             strpath = Replace(strpath, "file:\", "") + "\"
             fname = strpath + regno + ".pdf"
         Else
@@ -1063,6 +1064,7 @@ Public Class hallclass
             dc.ShowText(tarray(6))
             dc.SetTextMatrix(xval, yval)
             dc.ShowText(tarray(7))
+            dc.EndText()
 
 
             dc.Stroke()
@@ -1092,9 +1094,8 @@ Public Class hallclass
 
         Dim strpath As String
 
-        ' The CodeBase URI becomes a plain folder path here, for example file:\C:\app\bin turns
-        ' into C:\app\bin\.
-        strpath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
+        ' The folder of the assembly file, for example C:\app\bin, becomes C:\app\bin\.
+        strpath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         strpath = Replace(strpath, "file:\", "") + "\"
         Dim fname As String = strpath + regno + ".pdf"
 
@@ -1569,6 +1570,7 @@ Public Class hallclass
             dc.ShowText(tarray(6))
             dc.SetTextMatrix(xval, yval)
             dc.ShowText(tarray(7))
+            dc.EndText()
 
 
             dc.Stroke()
@@ -1594,7 +1596,7 @@ Public Class hallclass
         ' with no viewer and the temp folder with a viewer.
         If InStr(CNS, "203.0.113.10") = 0 Then
 
-            strpath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
+            strpath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
             strpath = Replace(strpath, "file:\", "") + "\"
             fname = strpath + regno + ".pdf"
         Else
@@ -2064,6 +2066,7 @@ Public Class hallclass
             dc.ShowText(tarray(6))
             dc.SetTextMatrix(xval, yval)
             dc.ShowText(tarray(7))
+            dc.EndText()
 
 
             dc.Stroke()
@@ -2116,7 +2119,7 @@ Public Class hallclass
 
         Dim imagefile As String = ""
         Dim img As Image
-        Dim lokcode As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
+        Dim lokcode As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
         imagefile = Replace(Replace(lokcode, "file:\", ""), "bin\Debug\", "").ToString
         img = Image.GetInstance(imagefile + "\fl.jpg")
@@ -2152,7 +2155,7 @@ Public Class hallclass
     Private Shared Sub Addimagefl(ByVal table As PdfPTable)
 
         Dim img As Image
-        Dim lokcode As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
+        Dim lokcode As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
         Dim imagefile As String = Replace(Replace(lokcode, "file:\", ""), "bin\Debug\", "").ToString
         img = Image.GetInstance(imagefile + "\flogo.png")
