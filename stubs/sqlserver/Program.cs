@@ -27,7 +27,18 @@ class Program
 		while (true)
 		{
 			TcpClient client = listener.AcceptTcpClient();
-			new Thread(() => new TdsSession(client, args[1]).Run()) { IsBackground = true }.Start();
+			// A session that fails (the client went away, PostgreSQL is down) ends alone.
+			new Thread(() =>
+			{
+				try
+				{
+					new TdsSession(client, args[1]).Run();
+				}
+				catch (Exception ex)
+				{
+					Console.WriteLine("session ended: " + ex.Message);
+				}
+			}) { IsBackground = true }.Start();
 		}
 	}
 }
@@ -76,7 +87,16 @@ class TdsSession
 				}
 				else if (type == RPC)
 				{
-					Send(Rpc(pg, new Reader(message, HeadersLength(message))));
+					byte[] reply;
+					try
+					{
+						reply = Rpc(pg, new Reader(message, HeadersLength(message)));
+					}
+					catch (NotSupportedException ex)
+					{
+						reply = Error(ex.Message, true);
+					}
+					Send(reply);
 				}
 			}
 		}

@@ -15,7 +15,7 @@ if ! su postgres -c "$pgbin/pg_ctl -D $data status" >/dev/null; then
 fi
 psql -h 127.0.0.1 -U postgres -tAc "select 1 from pg_database where datname = 'agent'" | grep -q 1 \
   || psql -h 127.0.0.1 -U postgres -qc "create database agent"
-psql -h 127.0.0.1 -U postgres -d agent -v ON_ERROR_STOP=1 -q -f "$here/../../002_hallticket/sql/schema.sql"
+PGOPTIONS="--client-min-messages=warning" psql -h 127.0.0.1 -U postgres -d agent -v ON_ERROR_STOP=1 -q -f "$here/../../002_hallticket/sql/schema.sql"
 
 if ! (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null; then
   dotnet build "$here/SqlServerStandIn.csproj" -v q -nologo >/dev/null
