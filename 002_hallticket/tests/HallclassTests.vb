@@ -42,19 +42,9 @@ Public Class HallclassTests
         End Using
     End Sub
 
-    Public Sub New()
-        CloseTickets()
-    End Sub
-
     ' The iTextSharp port's PdfWriter does not close the FileStream that hallclass hands it (the
     ' file is complete at doc.Close), and Mono opens that write-only stream unshared: until the
-    ' stream is finalized this process can neither replace a ticket nor open it, only map it.
-    Private Shared Sub CloseTickets()
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
-    End Sub
-
-    ' The words of every page, one space apart.
+    ' stream is finalized this process cannot open the ticket, only map it.
     Private Shared Function PdfText(ByVal fname As String) As String
         Dim bytes(CInt(New FileInfo(fname).Length) - 1) As Byte
         Using map = MemoryMappedFiles.MemoryMappedFile.CreateFromFile(Path.GetFullPath(fname), FileMode.Open), view = map.CreateViewStream()
