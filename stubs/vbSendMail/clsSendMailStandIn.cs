@@ -100,14 +100,17 @@ namespace vbSendMail.StandIn
 				m_Client = new TcpClient(m_SMTPHost, 25);
 				m_Reader = new StreamReader(m_Client.GetStream(), Encoding.ASCII);
 				m_Writer = new StreamWriter(m_Client.GetStream(), Encoding.ASCII) { NewLine = "\r\n", AutoFlush = true };
-				return Reply("220");
+				if (Reply("220"))
+				{
+					return true;
+				}
 			}
 			catch (Exception ex) when (ex is SocketException || ex is IOException)
 			{
 				m_LastError = ex.Message;
-				Disconnect();
-				return false;
 			}
+			Disconnect();
+			return false;
 		}
 
 		public void Send()
