@@ -124,18 +124,12 @@ namespace vbSendMail.StandIn
 			if (sent)
 			{
 				RaiseProgress(100);
-				foreach (__clsSendMail sink in m_ConnectionPoint.Sinks())
-				{
-					sink.SendSuccesful();
-				}
+				Raise(sink => sink.SendSuccesful());
 			}
 			else
 			{
 				string explanation = m_LastError;
-				foreach (__clsSendMail sink in m_ConnectionPoint.Sinks())
-				{
-					sink.SendFailed(ref explanation);
-				}
+				Raise(sink => sink.SendFailed(ref explanation));
 			}
 		}
 
@@ -251,17 +245,20 @@ namespace vbSendMail.StandIn
 
 		private void RaiseStatus(string status)
 		{
-			foreach (__clsSendMail sink in m_ConnectionPoint.Sinks())
-			{
-				sink.Status(ref status);
-			}
+			Raise(sink => sink.Status(ref status));
 		}
 
 		private void RaiseProgress(int percent)
 		{
+			Raise(sink => sink.Progress(ref percent));
+		}
+
+		/// <summary>Calls every advised sink in turn; a by-ref argument passes on what each one leaves.</summary>
+		private void Raise(Action<__clsSendMail> call)
+		{
 			foreach (__clsSendMail sink in m_ConnectionPoint.Sinks())
 			{
-				sink.Progress(ref percent);
+				call(sink);
 			}
 		}
 
