@@ -153,7 +153,7 @@ namespace vbSendMail.StandIn
 			{
 				return new MailAddress(AddressString).Address == AddressString;
 			}
-			catch (FormatException)
+			catch (Exception ex) when (ex is FormatException || ex is ArgumentException)
 			{
 				return false;
 			}
@@ -162,7 +162,15 @@ namespace vbSendMail.StandIn
 		public bool Ping(ref string Address, ref string RoundTripTime, ref string DataSize, ref bool DataMatch)
 		{
 			byte[] data = Encoding.ASCII.GetBytes("vbSendMail ping");
-			PingReply reply = new Ping().Send(Address, 2000, data);
+			PingReply reply;
+			try
+			{
+				reply = new Ping().Send(Address, 2000, data);
+			}
+			catch (SocketException)
+			{
+				return false;
+			}
 			if (reply.Status != IPStatus.Success)
 			{
 				return false;
@@ -180,7 +188,14 @@ namespace vbSendMail.StandIn
 
 		public string GetIPAddress(ref string sHostName)
 		{
-			return Dns.GetHostAddresses(sHostName).First(a => a.AddressFamily == AddressFamily.InterNetwork).ToString();
+			try
+			{
+				return Dns.GetHostAddresses(sHostName).First(a => a.AddressFamily == AddressFamily.InterNetwork).ToString();
+			}
+			catch (SocketException)
+			{
+				return "";
+			}
 		}
 
 		public string GetContentType(string strFile, ref string strDefault)
