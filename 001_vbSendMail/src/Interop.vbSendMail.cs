@@ -370,6 +370,25 @@ namespace vbSendMail
 
 		public void Dispose()
 		{
+			Monitor.Enter(this);
+			try
+			{
+				if (m_ConnectionPoint != null)
+				{
+					int nCount = m_aEventSinkHelpers.Count;
+					for (int nIndex = 0; nIndex < nCount; nIndex++)
+					{
+						m_ConnectionPoint.Unadvise(((__clsSendMail_SinkHelper)m_aEventSinkHelpers[nIndex]).m_dwCookie);
+					}
+					Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+			finally
+			{
+				Monitor.Exit(this);
+			}
 			GC.SuppressFinalize(this);
 		}
 	}

@@ -1,4 +1,7 @@
+using System;
 using System.Collections.Generic;
+using System.Reflection;
+using System.Runtime.InteropServices;
 using vbSendMail;
 using vbSendMail.StandIn;
 using Xunit;
@@ -77,5 +80,21 @@ public class EventProviderTests
 		component.Send();
 
 		Assert.Equal(new[] { "rewritten by the first handler" }, calls);
+	}
+
+	[Fact]
+	public void DisposingTheProviderUnadvisesTheHandlersItStillHolds()
+	{
+		// The runtime builds the provider that ComEventInterface names over the component, and
+		// disposes it when it lets the component go.
+		ComEventInterfaceAttribute source = (ComEventInterfaceAttribute)typeof(__clsSendMail_Event).GetCustomAttributes(typeof(ComEventInterfaceAttribute), false)[0];
+		__clsSendMail_Event provider = (__clsSendMail_Event)Activator.CreateInstance(source.EventProvider, BindingFlags.Instance | BindingFlags.Public, null, new object[] { component }, null);
+		provider.SendFailed += (ref string explanation) => calls.Add("failed");
+		provider.Progress += (ref int percent) => calls.Add("progress");
+
+		((IDisposable)provider).Dispose();
+		component.Send();
+
+		Assert.Empty(calls);
 	}
 }
