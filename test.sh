@@ -10,5 +10,7 @@ runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 # -noappdomain: Mono cannot release the stand-in's COM-wrapped connection point while an app
 # domain unloads.
 mono "$runner" 001_vbSendMail/tests/bin/Debug/net48/vbSendMail.Tests.dll -noappdomain
-# -noshadow: hallclass loads fl.jpg and flogo.png from the folder of hallticket.dll.
-mono "$runner" 002_hallticket/tests/bin/Debug/net48/hallticket.Tests.dll -noshadow
+# -noshadow: hallclass loads fl.jpg and flogo.png from the folder of hallticket.dll. The large
+# nursery keeps collections out of the run: SqlClient's pool takes back a connection left open only
+# once it is collected, so the connection test sees every one that a ticket leaves open.
+MONO_GC_PARAMS=nursery-size=512m mono "$runner" 002_hallticket/tests/bin/Debug/net48/hallticket.Tests.dll -noshadow

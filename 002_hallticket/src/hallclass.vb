@@ -56,9 +56,12 @@ Public Class hallclass
         scmd.CommandText = sp_name
         scmd.Connection = sconn
         sdata = New SqlDataAdapter(scmd)
-        sdata.Fill(sdt)
-        scmd.Dispose()
-        sconn.Close()
+        Try
+            sdata.Fill(sdt)
+        Finally
+            scmd.Dispose()
+            sconn.Close()
+        End Try
         Return sdt
     End Function
     ''' <summary>
@@ -80,9 +83,12 @@ Public Class hallclass
         cmd.Connection = sconn
         cmd.CommandTimeout = 200
         sdata = New SqlDataAdapter(cmd)
-        sdata.Fill(sdt)
-        cmd.Dispose()
-        sconn.Close()
+        Try
+            sdata.Fill(sdt)
+        Finally
+            cmd.Dispose()
+            sconn.Close()
+        End Try
         Return sdt
     End Function
     ''' <summary>
@@ -153,11 +159,12 @@ Public Class hallclass
         Dim doc As New Document(PageSize.A4, 5.0F, 5.0F, 25.0F, 5.0F)
         ' Creates the PdfWriter
         Dim oWrite
+        Dim oFs As FileStream
         Try
 
             ' FileMode.Create truncates an existing file. A sharing violation or a missing folder
             ' lands in the Catch and produces the message.
-            Dim oFs As New FileStream(fname, FileMode.Create, FileAccess.Write)
+            oFs = New FileStream(fname, FileMode.Create, FileAccess.Write)
 
             oWrite = PdfWriter.GetInstance(doc, oFs)
 
@@ -176,9 +183,8 @@ Public Class hallclass
         Dim dt As New DataTable
         Dim ds As New DataSet
         Dim Sql As String = "select * from f_hallticket (@regno)"
-        ' The adapter is given the connection string, not conn, so Fill opens and closes a
-        ' connection of its own for this query.
-        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, CNS)
+        ' The adapter is given conn, already open, so Fill leaves it open until the Close below.
+        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, conn)
         ' regno is bound as a parameter of f_hallticket rather than pasted into the SQL text.
         ' AddWithValue sends it as nvarchar.
         da.SelectCommand.Parameters.AddWithValue("@regno", regno)
@@ -186,10 +192,12 @@ Public Class hallclass
         ' The timeout is in seconds; the default would be 30.
         da.SelectCommand.CommandTimeout = 500
         da.Fill(dt)
+        conn.Close()
         ' Only row 0 is used and any further rows are ignored. With no rows the document is never
-        ' opened, so the file created above stays empty.
+        ' opened, so the file created above is closed empty.
         If dt.Rows.Count = 0 Then
             errmsg = "Details not available."
+            oFs.Close()
 
         Else
 
@@ -400,6 +408,7 @@ Public Class hallclass
             ' surfaces from Fill on the next line.
             sqlcmdo.Connection = OpenConnection4()
             da.Fill(dt5)
+            CloseConnection(sqlcmdo.Connection)
             ' Columns are read by position: 0 is the user name, 1 the password and 2 the profile
             ' status, matching head(2) to head(4). If sp_getonlineac changes its column order, the
             ' values print under the wrong labels. No row leaves all three blank.
@@ -559,9 +568,10 @@ Public Class hallclass
             doc.Open()
             doc.Add(tableimg)
 
-            ' Close writes the end of the PDF and closes oFs along with it. The file is not a
-            ' readable PDF until this runs.
+            ' Close writes the end of the PDF; the PdfWriter leaves oFs open, so it is closed
+            ' here. The file is not a readable PDF until this runs.
             doc.Close()
+            oFs.Close()
             Dim proc As New Process()
             proc.StartInfo.FileName = fname
             proc.StartInfo.CreateNoWindow = True
@@ -613,9 +623,10 @@ Public Class hallclass
         Dim doc As New Document(PageSize.A4, 5.0F, 5.0F, 25.0F, 5.0F)
         ' Creates the PdfWriter
         Dim oWrite
+        Dim oFs As FileStream
         Try
 
-            Dim oFs As New FileStream(fname, FileMode.Create, FileAccess.Write)
+            oFs = New FileStream(fname, FileMode.Create, FileAccess.Write)
 
             oWrite = PdfWriter.GetInstance(doc, oFs)
 
@@ -634,13 +645,15 @@ Public Class hallclass
         Dim dt As New DataTable
         Dim ds As New DataSet
         Dim Sql As String = "select * from f_hallticket (@regno)"
-        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, CNS)
+        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, conn)
         da.SelectCommand.Parameters.AddWithValue("@regno", regno)
         da.SelectCommand.CommandType = CommandType.Text
         da.SelectCommand.CommandTimeout = 500
         da.Fill(dt)
+        conn.Close()
         If dt.Rows.Count = 0 Then
             errmsg = "Details not available."
+            oFs.Close()
 
         Else
 
@@ -751,6 +764,7 @@ Public Class hallclass
             da = New SqlDataAdapter(sqlcmdo)
             sqlcmdo.Connection = OpenConnection4()
             da.Fill(dt5)
+            CloseConnection(sqlcmdo.Connection)
             ' Positional columns from sp_getonlineac map to UserName, Password and Profile Status,
             ' in that order.
             If dt5.Rows.Count > 0 Then
@@ -1016,6 +1030,7 @@ Public Class hallclass
             dc.LineTo(x, y - 140)
 
             dc.ClosePath()
+            dc.Stroke()
 
             Dim xval As Integer = 475
             Dim yval As Integer = 680
@@ -1067,10 +1082,8 @@ Public Class hallclass
             dc.EndText()
 
 
-            dc.Stroke()
-
-
             doc.Close()
+            oFs.Close()
             ' This is the same CNS test as at the top of this method: the viewer opens only when
             ' the file went to the temp folder.
             If InStr(CNS, "203.0.113.10") > 0 Then
@@ -1116,9 +1129,10 @@ Public Class hallclass
         Dim doc As New Document(PageSize.A4, 5.0F, 5.0F, 25.0F, 5.0F)
         ' Creates the PdfWriter
         Dim oWrite
+        Dim oFs As FileStream
         Try
 
-            Dim oFs As New FileStream(fname, FileMode.Create, FileAccess.Write)
+            oFs = New FileStream(fname, FileMode.Create, FileAccess.Write)
 
             oWrite = PdfWriter.GetInstance(doc, oFs)
 
@@ -1137,15 +1151,17 @@ Public Class hallclass
         Dim dt As New DataTable
         Dim ds As New DataSet
         Dim Sql As String = "select * from f_hallticket (@regno)"
-        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, CNS)
+        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, conn)
         da.SelectCommand.Parameters.AddWithValue("@regno", regno)
         da.SelectCommand.CommandType = CommandType.Text
         da.SelectCommand.CommandTimeout = 500
         da.Fill(dt)
+        conn.Close()
         ' In this case the return value becomes the message, and the file already created at fname
         ' is left empty.
         If dt.Rows.Count = 0 Then
             printhallea = "Details not available."
+            oFs.Close()
 
         Else
 
@@ -1266,6 +1282,7 @@ Public Class hallclass
             da = New SqlDataAdapter(sqlcmdo)
             sqlcmdo.Connection = OpenConnection4()
             da.Fill(dt5)
+            CloseConnection(sqlcmdo.Connection)
             ' Positional columns from sp_getonlineac map to UserName, Password and Profile Status,
             ' in that order.
             If dt5.Rows.Count > 0 Then
@@ -1525,6 +1542,7 @@ Public Class hallclass
             dc.LineTo(x, y - 140)
 
             dc.ClosePath()
+            dc.Stroke()
 
             Dim xval As Integer = 475
             Dim yval As Integer = 680
@@ -1573,10 +1591,8 @@ Public Class hallclass
             dc.EndText()
 
 
-            dc.Stroke()
-
-
             doc.Close()
+            oFs.Close()
         End If
 
 101:
@@ -1617,9 +1633,10 @@ Public Class hallclass
         Dim doc As New Document(PageSize.A4, 5.0F, 5.0F, 25.0F, 5.0F)
         ' Creates the PdfWriter
         Dim oWrite
+        Dim oFs As FileStream
         Try
 
-            Dim oFs As New FileStream(fname, FileMode.Create, FileAccess.Write)
+            oFs = New FileStream(fname, FileMode.Create, FileAccess.Write)
 
             oWrite = PdfWriter.GetInstance(doc, oFs)
 
@@ -1638,13 +1655,15 @@ Public Class hallclass
         Dim dt As New DataTable
         Dim ds As New DataSet
         Dim Sql As String = "select * from f_hallticket (@regno)"
-        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, CNS)
+        Dim da As SqlDataAdapter = New SqlDataAdapter(Sql, conn)
         da.SelectCommand.Parameters.AddWithValue("@regno", regno)
         da.SelectCommand.CommandType = CommandType.Text
         da.SelectCommand.CommandTimeout = 500
         da.Fill(dt)
+        conn.Close()
         If dt.Rows.Count = 0 Then
             errmsg = "Details not available."
+            oFs.Close()
 
         Else
 
@@ -1764,6 +1783,7 @@ Public Class hallclass
             da = New SqlDataAdapter(sqlcmdo)
             sqlcmdo.Connection = OpenConnection4()
             da.Fill(dt5)
+            CloseConnection(sqlcmdo.Connection)
             ' Positional columns from sp_getonlineac map to UserName, Password and Profile Status,
             ' in that order.
             If dt5.Rows.Count > 0 Then
@@ -2021,6 +2041,7 @@ Public Class hallclass
             dc.LineTo(x, y - 140)
 
             dc.ClosePath()
+            dc.Stroke()
 
             Dim xval As Integer = 475
             Dim yval As Integer = 680
@@ -2069,10 +2090,8 @@ Public Class hallclass
             dc.EndText()
 
 
-            dc.Stroke()
-
-
             doc.Close()
+            oFs.Close()
             ' This is the same CNS test as at the top: the viewer is started only for the
             ' temp-folder case. In a getregnos batch that means one viewer per ticket.
             If InStr(CNS, "203.0.113.10") > 0 Then

@@ -42,16 +42,23 @@ Public Class HallclassTests
         End Using
     End Sub
 
-    ' The iTextSharp port's PdfWriter does not close the FileStream that hallclass hands it (the
-    ' file is complete at doc.Close), and Mono opens that write-only stream unshared: until the
-    ' stream is finalized this process cannot open the ticket, only map it.
     Private Shared Function PdfText(ByVal fname As String) As String
-        Dim bytes(CInt(New FileInfo(fname).Length) - 1) As Byte
-        Using map = MemoryMappedFiles.MemoryMappedFile.CreateFromFile(Path.GetFullPath(fname), FileMode.Open), view = map.CreateViewStream()
-            view.Read(bytes, 0, bytes.Length)
-        End Using
-        Using doc = UglyToad.PdfPig.PdfDocument.Open(bytes)
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(File.ReadAllBytes(fname))
             Return String.Join(" ", doc.GetPages().SelectMany(Function(page) page.GetWords()).Select(Function(word) word.Text))
+        End Using
+    End Function
+
+    Private Shared Function PdfOperators(ByVal fname As String) As String
+        Using doc = UglyToad.PdfPig.PdfDocument.Open(File.ReadAllBytes(fname))
+            Return String.Join(" ", doc.GetPages().SelectMany(Function(page) page.Operations).Select(Function(operation) operation.Operator))
+        End Using
+    End Function
+
+    ' The PostgreSQL sessions behind the stand-in: one for each SqlClient connection ever open at once.
+    Private Shared Function Sessions() As Integer
+        Using conn As New SqlConnection(Configuration.ConfigurationManager.AppSettings("CNS"))
+            conn.Open()
+            Return CInt(New SqlCommand("select count(*) from pg_stat_activity where datname = 'agent'", conn).ExecuteScalar())
         End Using
     End Function
 
@@ -99,6 +106,29 @@ Public Class HallclassTests
         Assert.Contains("USA PELVOZA PVT. LTD. Fee Collection", text)
         Assert.DoesNotContain("Zaldedor", text)
         Assert.DoesNotContain("10101234", text)
+    End Sub
+
+    <Fact>
+    Public Sub TicketsReturnEveryConnectionTheyOpen()
+        Insert(Regno)
+        hall.printhallea(Regno)
+        Dim before As Integer = Sessions()
+        hall.printhallea(Regno)
+        hall.printhalleo(Regno)
+        Assert.Throws(Of ComponentModel.Win32Exception)(Sub() hall.printhall(Regno))
+        hall.getregnos()
+        Assert.Equal(before, Sessions())
+    End Sub
+
+    ' A text object may not start inside a path, so the box is stroked before its note begins.
+    <Fact>
+    Public Sub ThePhotoBoxIsStrokedBeforeTheNoteInsideIt()
+        Insert(Regno)
+        Assert.Contains("m l l l h S BT", PdfOperators(hall.printhallea(Regno)))
+        hall.printhalleo(Regno)
+        Assert.Contains("m l l l h S BT", PdfOperators(Path.Combine(folder, Regno & ".pdf")))
+        hall.printhalle(Regno)
+        Assert.Contains("m l l l h S BT", PdfOperators(Path.Combine(folder, Regno & ".pdf")))
     End Sub
 
     <Fact>

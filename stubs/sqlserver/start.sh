@@ -19,8 +19,9 @@ PGOPTIONS="--client-min-messages=warning" psql -h 127.0.0.1 -U postgres -d agent
 
 if ! (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null; then
   dotnet build "$here/SqlServerStandIn.csproj" -v q -nologo >/dev/null
+  # No Npgsql pooling: one PostgreSQL session for each session of SqlClient, as pg_stat_activity shows.
   nohup mono "$here/bin/Debug/net48/SqlServerStandIn.exe" 14330 \
-    "Host=127.0.0.1;Port=5432;Username=postgres;Database=agent" >/tmp/sqlserver-stand-in.log 2>&1 &
+    "Host=127.0.0.1;Port=5432;Username=postgres;Database=agent;Pooling=false" >/tmp/sqlserver-stand-in.log 2>&1 &
   for _ in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null && break; sleep 0.2; done
 fi
 echo "PostgreSQL on 127.0.0.1:5432, SQL Server stand-in on 127.0.0.1:14330"
