@@ -100,10 +100,10 @@ namespace vbSendMail
 		private void Init()
 		{
 			System.Runtime.InteropServices.ComTypes.IConnectionPoint pCP = null;
-			// This is the IID of the __clsSendMail source interface declared below. The two must
-			// stay equal, or FindConnectionPoint will not find the event source.
-			Guid tmp_guid = new Guid("60678E4B-98F4-4F62-9FF7-2F6D77CF434B");
-			m_ConnectionPointContainer.FindConnectionPoint(ref tmp_guid, out pCP);
+			// The IID of the __clsSendMail source interface declared below, whose connection point
+			// carries the events.
+			Guid riid = typeof(__clsSendMail).GUID;
+			m_ConnectionPointContainer.FindConnectionPoint(ref riid, out pCP);
 			m_ConnectionPoint = pCP;
 			m_aEventSinkHelpers = new ArrayList();
 		}
@@ -363,9 +363,9 @@ namespace vbSendMail
 		/// The argument must implement IConnectionPointContainer, or the cast throws
 		/// InvalidCastException.
 		/// </summary>
-		public __clsSendMail_EventProvider(object _param1)
+		public __clsSendMail_EventProvider(object connectionPointContainer)
 		{
-			m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)_param1;
+			m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)connectionPointContainer;
 		}
 
 		public void Dispose()
