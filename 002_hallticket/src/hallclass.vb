@@ -2138,9 +2138,9 @@ Public Class hallclass
 
         Dim imagefile As String = ""
         Dim img As Image
-        Dim lokcode As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
+        Dim asmfolder As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
-        imagefile = Replace(Replace(lokcode, "file:\", ""), "bin\Debug\", "").ToString
+        imagefile = Replace(Replace(asmfolder, "file:\", ""), "bin\Debug\", "").ToString
         img = Image.GetInstance(imagefile + "\fl.jpg")
         ' ScaleToFit keeps the aspect ratio within 25 x 11 points.
         img.ScaleToFit(25.0F, 11.0F)
@@ -2174,9 +2174,9 @@ Public Class hallclass
     Private Shared Sub Addimagefl(ByVal table As PdfPTable)
 
         Dim img As Image
-        Dim lokcode As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
+        Dim asmfolder As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
-        Dim imagefile As String = Replace(Replace(lokcode, "file:\", ""), "bin\Debug\", "").ToString
+        Dim imagefile As String = Replace(Replace(asmfolder, "file:\", ""), "bin\Debug\", "").ToString
         img = Image.GetInstance(imagefile + "\flogo.png")
         ' Scaled within 180 x 43 points, keeping the aspect ratio. With 3 points of top padding
         ' and the default 2 at the bottom, 48 points fit the fixed 50.
